@@ -1,5 +1,44 @@
 Imports System.Threading
 
+''' <summary>
+''' The main window: the criteria controller with the licence object's criteria module, the seed
+''' panel, the result panel and the preview of the picture under the mouse.
+''' </summary>
+Public Class Form1
+
+    Private Sub Form1_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        Dim license As ILicenseObject = ScraperApplicationModule.currentScraperApplication.MyLicense
+        Me.Text = license.Title
+        With CriteriaController1
+            .SeedPanel = SeedPanel
+            .ObjPanel = ObjPanel
+            .ImgBox = ImgBox
+            .LabelBox = LabelBox
+            .AddCriteriaControlPanel(license.currentCriteriaModule)
+        End With
+    End Sub
+
+    Private Sub SeedsLeft(ByVal val As Object) Handles CriteriaController1.threadalerts
+        lblSeedsLeft.Text = String.Format("Seeds left: {0}", val)
+    End Sub
+
+    ''' <summary>
+    ''' Starts a scratch unit for every seed, each waiting for the seed before it.
+    ''' </summary>
+    Private Sub RunSeeds() Handles CriteriaController1.RunButtonClicked
+        Dim lastseed As seed = Nothing
+        For Each thisSeed As seed In SeedPanel.Controls.OfType(Of seed).ToList
+            CriteriaController1.criteriaPanel.CreateScratchUnit(thisSeed, Nothing, Nothing, Nothing, lastseed)
+            lastseed = thisSeed
+        Next
+    End Sub
+
+    Private Sub btnSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSearch.Click
+        Dim terms() As String = txtSearch.Text.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+        If terms.Length > 0 Then ScraperApplicationModule.currentScraperApplication.MyLicense.currentSearchUnit(terms).StartWorker()
+    End Sub
+End Class
+
 Public Class seed
     Inherits Button
 
@@ -177,6 +216,10 @@ Public Class ThreadLogger
         success
         failed
         Reject
+        succeeded = success
+        systemException = failed
+        notTarget = Reject
+        OutofTargetRange = duplicate
     End Enum
 
     Private _messages As System.Collections.Generic.List(Of String)

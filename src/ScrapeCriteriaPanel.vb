@@ -129,12 +129,12 @@ Public Class ScrapeCriteriaPanel
         MsgBox("pictures saved")
     End Sub
 
-    Public Sub ClearSeeds(seedPanel As Panel)
+    Public Sub ClearSeeds(seedPanel As Panel) Implements ICriteriaPanel.ClearSeeds
         seedPanel.Controls.Clear()
         _seedcount = 0
     End Sub
 
-    Public Function InitiateSeeds(args() As Object, init As Boolean, ByRef seedPanel As System.Windows.Forms.Panel, objPanel As Panel) As seed
+    Public Function InitiateSeeds(args() As Object, init As Boolean, ByRef seedPanel As System.Windows.Forms.Panel, objPanel As Panel) As seed Implements ICriteriaPanel.InitiateSeeds
         If init Then
 
             seedPanel.Controls.Clear()
@@ -296,7 +296,7 @@ Public Class ScrapeCriteriaPanel
         End Try
     End Sub
 
-    Public Function CreateScratchUnit(seed As seed, ByRef bl As BlackLister, htmlproxy As Net.WebProxy, picProxy As Net.WebProxy, ByVal lastseed As Object, Optional baseURL As String = "", Optional resetSeedCount As Boolean = False) As ScratcherUnit
+    Public Function CreateScratchUnit(seed As seed, ByRef bl As BlackLister, htmlproxy As Net.WebProxy, picProxy As Net.WebProxy, ByVal lastseed As Object, Optional baseURL As String = "", Optional resetSeedCount As Boolean = False) As ScratcherUnit Implements ICriteriaPanel.CreateScratchUnit
         With ScraperApplicationModule.currentScraperApplication.MyLicense.currentScratchInit(seed, String.Empty, _controller.StartBlackLister, htmlproxy, picProxy, baseURL)
             .StartWorker(lastseed)
             Return .scratchunit

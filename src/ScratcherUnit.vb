@@ -63,6 +63,12 @@ Public MustInherit Class ScratcherUnit
         End Get
     End Property
 
+    Public ReadOnly Property scratchunit As ScratcherUnit Implements IScratchUnit.scratchunit
+        Get
+            Return Me
+        End Get
+    End Property
+
     Public ReadOnly Property Document As HtmlDocument
         Get
             Return _doc
