@@ -1,5 +1,6 @@
 ''' <summary>
-''' Reads a URL list file of the site-list folder into a list box, one URL a line.
+''' Reads a URL list file of the site-list folder into a list box, one URL a line, and makes the
+''' list box ready for selecting.
 ''' </summary>
 Public Class BackDoorURLListReader
     Private _list As ListBox
@@ -15,5 +16,6 @@ Public Class BackDoorURLListReader
         For Each line As String In IO.File.ReadAllLines(_file)
             If line.Trim <> String.Empty Then _list.Items.Add(line.Trim)
         Next
+        _list.Enabled = True
     End Sub
 End Class

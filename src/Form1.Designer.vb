@@ -37,13 +37,13 @@ Partial Class Form1
         '
         Me.CriteriaController1.Location = New System.Drawing.Point(12, 12)
         Me.CriteriaController1.Name = "CriteriaController1"
-        Me.CriteriaController1.Size = New System.Drawing.Size(725, 202)
+        Me.CriteriaController1.Size = New System.Drawing.Size(850, 225)
         Me.CriteriaController1.TabIndex = 0
         '
         'CheckBox1
         '
         Me.CheckBox1.AutoSize = True
-        Me.CheckBox1.Location = New System.Drawing.Point(750, 15)
+        Me.CheckBox1.Location = New System.Drawing.Point(870, 15)
         Me.CheckBox1.Name = "CheckBox1"
         Me.CheckBox1.Size = New System.Drawing.Size(170, 17)
         Me.CheckBox1.TabIndex = 1
@@ -53,7 +53,7 @@ Partial Class Form1
         'lblSeedsLeft
         '
         Me.lblSeedsLeft.AutoSize = True
-        Me.lblSeedsLeft.Location = New System.Drawing.Point(750, 40)
+        Me.lblSeedsLeft.Location = New System.Drawing.Point(870, 40)
         Me.lblSeedsLeft.Name = "lblSeedsLeft"
         Me.lblSeedsLeft.Size = New System.Drawing.Size(70, 13)
         Me.lblSeedsLeft.TabIndex = 2
@@ -61,14 +61,14 @@ Partial Class Form1
         '
         'txtSearch
         '
-        Me.txtSearch.Location = New System.Drawing.Point(750, 70)
+        Me.txtSearch.Location = New System.Drawing.Point(870, 70)
         Me.txtSearch.Name = "txtSearch"
-        Me.txtSearch.Size = New System.Drawing.Size(220, 20)
+        Me.txtSearch.Size = New System.Drawing.Size(180, 20)
         Me.txtSearch.TabIndex = 3
         '
         'btnSearch
         '
-        Me.btnSearch.Location = New System.Drawing.Point(980, 68)
+        Me.btnSearch.Location = New System.Drawing.Point(1058, 68)
         Me.btnSearch.Name = "btnSearch"
         Me.btnSearch.Size = New System.Drawing.Size(75, 23)
         Me.btnSearch.TabIndex = 4
@@ -79,24 +79,24 @@ Partial Class Form1
         '
         Me.SeedPanel.AutoScroll = True
         Me.SeedPanel.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-        Me.SeedPanel.Location = New System.Drawing.Point(12, 220)
+        Me.SeedPanel.Location = New System.Drawing.Point(12, 245)
         Me.SeedPanel.Name = "SeedPanel"
-        Me.SeedPanel.Size = New System.Drawing.Size(360, 480)
+        Me.SeedPanel.Size = New System.Drawing.Size(360, 455)
         Me.SeedPanel.TabIndex = 5
         '
         'ObjPanel
         '
         Me.ObjPanel.AutoScroll = True
         Me.ObjPanel.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-        Me.ObjPanel.Location = New System.Drawing.Point(380, 220)
+        Me.ObjPanel.Location = New System.Drawing.Point(380, 245)
         Me.ObjPanel.Name = "ObjPanel"
-        Me.ObjPanel.Size = New System.Drawing.Size(440, 480)
+        Me.ObjPanel.Size = New System.Drawing.Size(440, 455)
         Me.ObjPanel.TabIndex = 6
         '
         'ImgBox
         '
         Me.ImgBox.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-        Me.ImgBox.Location = New System.Drawing.Point(830, 220)
+        Me.ImgBox.Location = New System.Drawing.Point(830, 245)
         Me.ImgBox.Name = "ImgBox"
         Me.ImgBox.Size = New System.Drawing.Size(300, 300)
         Me.ImgBox.SizeMode = System.Windows.Forms.PictureBoxSizeMode.Zoom
@@ -105,7 +105,7 @@ Partial Class Form1
         '
         'LabelBox
         '
-        Me.LabelBox.Location = New System.Drawing.Point(830, 530)
+        Me.LabelBox.Location = New System.Drawing.Point(830, 555)
         Me.LabelBox.Name = "LabelBox"
         Me.LabelBox.ReadOnly = True
         Me.LabelBox.Size = New System.Drawing.Size(300, 20)
@@ -113,8 +113,7 @@ Partial Class Form1
         '
         'Form1
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.None
         Me.ClientSize = New System.Drawing.Size(1145, 712)
         Me.Controls.Add(Me.LabelBox)
         Me.Controls.Add(Me.ImgBox)
