@@ -12,6 +12,7 @@ Public Class StartTests
                              Assert.Equal("sites.txt", criteria.FileList.Text)
                              Assert.True(Directory.Exists("BackDoorImages"))
                              Assert.Equal(New Object() {work.Root & "a.html", work.Root & "b.html"}, criteria.ListBox1.Items.Cast(Of Object))
+                             Assert.True(criteria.ListBox1.Enabled)
                              criteria.ListBox1.SetSelected(0, True)
                              criteria.ListBox1.SetSelected(1, True)
                              Assert.Equal("URL: 2    Selected: 2", criteria.Label5.Text)
