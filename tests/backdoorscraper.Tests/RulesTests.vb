@@ -29,12 +29,14 @@ Public Class RulesTests
 
     <Fact>
     Public Sub SeedStaysFailedAndShowsItsThreadCountOnce()
-        Dim unit As New seed("Job", New String() {"url"}, Nothing)
-        unit.percent = -4
-        Assert.Equal("Job (4 threads) : Initialized", unit.SeedDesc)
-        Assert.Equal(0, unit.percent)
-        unit.Status = seed.seedStatus.failed
-        unit.Status = seed.seedStatus.Completed
-        Assert.Equal("Job (4 threads) : Failed", unit.SeedDesc)
+        Workspace.Ui(Sub()
+                         Dim unit As New seed("Job", New String() {"url"}, Nothing)
+                         unit.percent = -4
+                         Assert.Equal("Job (4 threads) : Initialized", unit.SeedDesc)
+                         Assert.Equal(0, unit.percent)
+                         unit.Status = seed.seedStatus.failed
+                         unit.Status = seed.seedStatus.Completed
+                         Assert.Equal("Job (4 threads) : Failed", unit.SeedDesc)
+                     End Sub)
     End Sub
 End Class

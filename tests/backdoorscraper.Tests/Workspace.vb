@@ -11,13 +11,12 @@ Imports System.Configuration
 Public Class Workspace
     Implements IDisposable
 
-    Private Shared _ui As SynchronizationContext
+    Private Shared ReadOnly _ui As SynchronizationContext = StartUiThread()
     Public ReadOnly Folder As String
     Public ReadOnly Root As String
     Private ReadOnly _server As searchserver.SiteServer
 
     Public Sub New()
-        If _ui Is Nothing Then StartUiThread()
         Folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(Path.Combine(Folder, "site"))
         Environment.CurrentDirectory = Folder
@@ -26,18 +25,20 @@ Public Class Workspace
         _server = New searchserver.SiteServer(port, Path.Combine(Folder, "site"))
     End Sub
 
-    Private Shared Sub StartUiThread()
+    Private Shared Function StartUiThread() As SynchronizationContext
+        Dim context As SynchronizationContext = Nothing
         Dim ready As New ManualResetEvent(False)
         Dim ui As New Thread(Sub()
-                                 _ui = New WindowsFormsSynchronizationContext()
-                                 SynchronizationContext.SetSynchronizationContext(_ui)
+                                 context = New WindowsFormsSynchronizationContext()
+                                 SynchronizationContext.SetSynchronizationContext(context)
                                  ready.Set()
                                  Application.Run()
                              End Sub) With {.IsBackground = True}
         ui.SetApartmentState(ApartmentState.STA)
         ui.Start()
         ready.WaitOne()
-    End Sub
+        Return context
+    End Function
 
     Public Shared Function Ui(Of T)(ByVal work As Func(Of T)) As T
         Dim result As T
