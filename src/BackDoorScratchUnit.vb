@@ -55,10 +55,7 @@ Public Class BackDoorScratchUnit
                                                  ByRef BlackLastReturnString As String, ByRef errorcnt As Integer) As Object
         If arg.StartsWith("SUBSPIDER||") Then Return arg
         Try
-            Dim img As Image
-            Using client As New WebClient With {.Proxy = SecondaryProxyObject}
-                img = Image.FromStream(New IO.MemoryStream(client.DownloadData(arg)))
-            End Using
+            Dim img As Image = ResultObjectHelper.FetchImage(arg, SecondaryProxyObject)
             If img.Width < CInt(seedArgs(1)) OrElse img.Height < CInt(seedArgs(2)) Then Return Nothing
             img.Tag = New ImageDefinition(site, arg, _smartName)
             BlackLastReturnString = String.Format("{0}_{1}", site, arg)

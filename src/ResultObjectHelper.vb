@@ -23,8 +23,15 @@ Public Class ResultObjectHelper
     ''' The image of an img element of the loaded document, fetched from its address.
     ''' </summary>
     Public Shared Function CreateImageFromHTMLCopy(ByVal document As HtmlDocument, ByVal element As HtmlElement) As Image
-        Using client As New Net.WebClient With {.Proxy = Nothing}
-            Return Image.FromStream(New IO.MemoryStream(client.DownloadData(New Uri(document.Url, element.GetAttribute("src")))))
+        Return FetchImage(New Uri(document.Url, element.GetAttribute("src")).AbsoluteUri, Nothing)
+    End Function
+
+    ''' <summary>
+    ''' The image at the address, fetched through the proxy (none when it is Nothing).
+    ''' </summary>
+    Public Shared Function FetchImage(ByVal address As String, ByVal proxy As Net.WebProxy) As Image
+        Using client As New Net.WebClient With {.Proxy = proxy}
+            Return Image.FromStream(New IO.MemoryStream(client.DownloadData(address)))
         End Using
     End Function
 End Class
