@@ -29,8 +29,7 @@ Public Class BackDoorScratchUnit
 
     ''' <summary>
     ''' An img gives its address; an a, when spidering, gives "SUBSPIDER||link~site" for a link
-    ''' to another page of the same site. Anything else gives Nothing. It never throws, since Work
-    ''' neither adds nor counts an element whose tag throws.
+    ''' to another page of the same site. Anything else, or a tag that can't be read, gives Nothing.
     ''' </summary>
     Public Overrides Function GetItemFromTag(ByRef arg As Object, ByVal url As String, initPage As Boolean,
                                              doc As HtmlDocument) As Object

@@ -131,9 +131,9 @@ Public Class seed
             ' while Started.
             RemoveHandler Me.Click, AddressOf seed_Click
             AddHandler Me.Click, AddressOf seed_Click
-            ' Focus follows the newly started button only while CheckBox1 on the active form is
-            ' checked.
-            If CType(Form1.ActiveForm, Form1).CheckBox1.Checked Then Me.Focus()
+            ' Focus follows the newly started button only while CheckBox1 on the seed's own
+            ' window is checked. A seed with no base control has no window.
+            If myform IsNot Nothing AndAlso myform.CheckBox1.Checked Then Me.Focus()
             Me.BackColor = Color.Gray
         End If
 

@@ -116,7 +116,9 @@ Public Class ScrapeCriteriaPanel
                     sFile = String.Format("{0}{3}/{1}_{2}.png", cpath, Now.ToOADate.ToString, c, idef.dir)
                     idef = Nothing
                     SyncLock New Object
-                        bx.Image.Clone.Save(sFile, ImageFormat.Png)
+                        Using copy As Image = bx.Image.Clone
+                            copy.Save(sFile, ImageFormat.Png)
+                        End Using
                     End SyncLock
 
                 End If
@@ -124,6 +126,9 @@ Public Class ScrapeCriteriaPanel
                 c += 1
                 bx = Nothing
             End If
+        Next
+        For Each member As System.Windows.Forms.Control In _resultPanel.Controls.Cast(Of Control).ToList
+            member.Dispose()
         Next
         _resultPanel.Controls.Clear()
         MsgBox("pictures saved")
@@ -232,8 +237,11 @@ Public Class ScrapeCriteriaPanel
                                     sFile = String.Format("{0}{3}/{1}_{2}.png", _picpath, Now.ToOADate.ToString, _resultPanel.Controls.Count, ide.dir)
 
                                     SyncLock New Object
-                                        retobj.Clone.Save(sFile, ImageFormat.Png)
+                                        Using copy As Image = retobj.Clone
+                                            copy.Save(sFile, ImageFormat.Png)
+                                        End Using
                                     End SyncLock
+                                    retobj.Dispose()
                                     retobj = Nothing
 
                                 Catch ex As Exception
@@ -360,12 +368,12 @@ Public Class ScrapeCriteriaPanel
         CheckBox1.Text = String.Format("Grab First {0} ", _package)
     End Sub
     ''' <summary>
-    ''' Negative values become 5, values above 5000 become 5000, and non-numeric text becomes 5. A
-    ''' package of 0 makes CheckBox1 and Button1 act on no items.
+    ''' Negative values become 5, values above 5000 become 5000, fractions are rounded, and
+    ''' non-numeric text becomes 5. A package of 0 makes CheckBox1 and Button1 act on no items.
     ''' </summary>
     Private Sub TextBox3_TextChanged(sender As Object, e As EventArgs) Handles TextBox3.TextChanged
         If IsNumeric(TextBox3.Text) Then
-            _package = Convert.ToInt32(TextBox3.Text)
+            _package = CInt(Math.Max(Math.Min(CDbl(TextBox3.Text), 5001), -1))
 
             If _package < 0 Then
                 _package = 5

@@ -171,10 +171,14 @@ Public MustInherit Class ScratcherUnit
             logger.Log(ThreadLogger.logstatus.systemException, URL, "URL Failed to load in Web Browser")
             _seed.Status = seed.seedStatus.failed
             _seed.percent = 100
+            _seed.Report("", -1)
+            _seed.PostCollection(Nothing)
         Catch ex As Exception
             logger.Log(ThreadLogger.logstatus.systemException, URL, ex.ToString)
             _seed.Status = seed.seedStatus.failed
             _seed.percent = 100
+            _seed.Report("", -1)
+            _seed.PostCollection(Nothing)
         Finally
 
         End Try
@@ -390,6 +394,8 @@ Public MustInherit Class ScratcherUnit
                             End If
                             addedcount = e.Result(0).Count + l
                         Catch ex As Exception
+                            l += 1
+                            addedcount = e.Result(0).Count + l
                             logger.Log(ThreadLogger.logstatus.systemException, brow, ex.ToString)
                         End Try
                     Next

@@ -10,18 +10,26 @@ Public Class ScratchTests
     <Fact>
     Public Sub ScratchShowsLargeImagesOnceAndTheBlacklistKeepsThemOut()
         Using work As New Workspace
-            work.ListFile("sites.txt", HomePage(work, ""), "http://127.0.0.1:1/down.html")
+            work.ListFile("sites.txt", HomePage(work, ""), "http://127.0.0.1:1/down.html", "no-scheme.example")
             Dim window As Form1 = work.Open()
             Workspace.Scratch(window)
             Assert.Equal(2, Workspace.Thumbnails(window).Length)
             Assert.Contains("Results: 2 thread(s) successful.1 thread(s) rejected.", Workspace.Seeds(window)(0))
             Assert.Contains("1 thread(s) failed", Workspace.Seeds(window)(1))
+            Assert.EndsWith("no-scheme.example: Failed", Workspace.Seeds(window)(2))
             Assert.Equal("Seeds left: 0", Workspace.Ui(Function() window.lblSeedsLeft.Text))
             Assert.Contains("URL site did not load", File.ReadAllText(work.Files("BackDoorLogPath", "*down*exceptions.xml").Single))
             Assert.Single(work.Files("BackDoorBlackListPath", "BackDoorImagesScrubbed.xml"))
             Workspace.Ui(Sub() window.Close())
 
             Dim again As Form1 = work.Open()
+            ' The seeds start while another window is the active one, with focus following them.
+            Dim other As Form = Workspace.Ui(Function() New Form)
+            Workspace.Ui(Sub()
+                             again.CheckBox1.Checked = True
+                             other.Show()
+                         End Sub)
+            Assert.True(Workspace.WaitFor(Function() Form.ActiveForm Is other))
             Workspace.Scratch(again)
             Assert.Empty(Workspace.Thumbnails(again))
             Assert.Contains("2 thread(s) were duplicate", Workspace.Seeds(again)(0))

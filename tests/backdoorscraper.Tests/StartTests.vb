@@ -53,7 +53,7 @@ Public Class StartTests
             Dim window As Form1 = work.Open()
             Workspace.Ui(Sub()
                              Dim criteria As ScrapeCriteriaPanel = Workspace.Criteria(window)
-                             For Each entry In {({"-3", "5"}), ({"many", "5"}), ({"9000", "5000"}), ({"2", "2"})}
+                             For Each entry In {({"-3", "5"}), ({"many", "5"}), ({"9000", "5000"}), ({"99999999999", "5000"}), ({"2.6", "3"}), ({"2", "2"})}
                                  criteria.TextBox3.Text = entry(0)
                                  Assert.Equal(String.Format("Grab First {0} ", entry(1)), criteria.CheckBox1.Text)
                                  Assert.Equal(String.Format("Remove First {0} ", entry(1)), criteria.Button1.Text)
