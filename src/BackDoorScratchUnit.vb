@@ -51,13 +51,13 @@ Public Class BackDoorScratchUnit
     ''' Min Width wide and Min Height high, and is then recorded for the blacklist.
     ''' </summary>
     Public Overrides Function AbstractHTMLObject(ByVal arg As String, ByVal site As String,
-                                                 ByRef BlackLastReturnString As String, ByRef errorcnt As Integer) As Object
+                                                 ByRef BlackListReturnString As String, ByRef errorcnt As Integer) As Object
         If arg.StartsWith("SUBSPIDER||") Then Return arg
         Try
             Dim img As Image = ResultObjectHelper.FetchImage(arg, SecondaryProxyObject)
             If img.Width < CInt(seedArgs(1)) OrElse img.Height < CInt(seedArgs(2)) Then Return Nothing
             img.Tag = New ImageDefinition(site, arg, _smartName)
-            BlackLastReturnString = String.Format("{0}_{1}", site, arg)
+            BlackListReturnString = String.Format("{0}_{1}", site, arg)
             Return img
         Catch ex As Exception
             Return Nothing
@@ -65,7 +65,7 @@ Public Class BackDoorScratchUnit
     End Function
 
     Public Overrides Sub CreateAndStartLogger(ByVal cnt As Integer)
-        logger = NewLogger(_tempStr, cnt)
+        logger = NewLogger(_pageURL, cnt)
     End Sub
 
     ''' <summary>

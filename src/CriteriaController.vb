@@ -66,16 +66,16 @@ Public Class CriteriaController
         ' Snapshot the seed controls first, because disposing a control still in the collection
         ' removes it and shifts the indexes. With no seeds the array is empty and neither loop
         ' runs.
-        Dim allSeds(_seedPanel.Controls.Count - 1) As Object
+        Dim allSeeds(_seedPanel.Controls.Count - 1) As Object
         For I As Integer = 0 To _seedPanel.Controls.Count - 1
-            allSeds(I) = _seedPanel.Controls(I)
+            allSeeds(I) = _seedPanel.Controls(I)
 
         Next
         ' Clear only detaches the controls; they are disposed one by one below.
         _seedPanel.Controls.Clear()
-        For y As Integer = 0 To allSeds.GetUpperBound(0)
-            Dim seed As Object = allSeds(y)
-            allSeds(y) = Nothing
+        For y As Integer = 0 To allSeeds.GetUpperBound(0)
+            Dim seed As Object = allSeeds(y)
+            allSeeds(y) = Nothing
             ' Late-bound call, which relies on Option Strict Off.
             seed.dispose()
             seed = Nothing

@@ -233,7 +233,7 @@ Public Class ThreadLogger
             ' Threads never logged under any status. For example, 10 threads with 6 successes, 1
             ' duplicate and 1 failure leave 2 lost. Logging more items than threadCount makes this
             ' negative, and Summarize then leaves it out.
-            Return (_totalThreadCount - (_sucessCount + _failCount + _duplicateCount + _rejectCount))
+            Return (_totalThreadCount - (_successCount + _failCount + _duplicateCount + _rejectCount))
         End Get
     End Property
 
@@ -251,7 +251,7 @@ Public Class ThreadLogger
         End Get
     End Property
 
-    Public Sub publishExceptuionLog()
+    Public Sub publishExceptionLog()
         ' Nothing is written if no failure was ever logged, because the list is created only on
         ' first use.
         If Me._exception IsNot Nothing Then
@@ -294,9 +294,9 @@ Public Class ThreadLogger
     Public Function Summarize() As Integer
         Dim summaryList As Text.StringBuilder = New Text.StringBuilder("Results: "), overallsummary As Integer = 0
 
-        If _sucessCount > 0 Then
+        If _successCount > 0 Then
             overallsummary = 3
-            summaryList.Append(_sucessCount.ToString).Append(" thread(s) successful.")
+            summaryList.Append(_successCount.ToString).Append(" thread(s) successful.")
         End If
 
         If _duplicateCount > 0 Then
@@ -307,7 +307,7 @@ Public Class ThreadLogger
 
         If _failCount > 0 Then
             ' A failure overrides earlier codes: 2 if any item succeeded, otherwise 0.
-            overallsummary = If(_sucessCount > 0, 2, 0)
+            overallsummary = If(_successCount > 0, 2, 0)
             summaryList.Append(_failCount.ToString).Append(" thread(s) failed .")
         End If
 
@@ -315,7 +315,7 @@ Public Class ThreadLogger
             ' Rejects give 1 only when nothing succeeded or failed, so duplicates plus rejects
             ' also give 1. For example, 5 successes and 1 failure give 2, and 2 failures and 1
             ' reject give 0.
-            overallsummary = If(_sucessCount = 0 AndAlso _failCount = 0, 1, overallsummary)
+            overallsummary = If(_successCount = 0 AndAlso _failCount = 0, 1, overallsummary)
             summaryList.Append(_rejectCount.ToString).Append(" thread(s) rejected.")
         End If
 
@@ -330,7 +330,7 @@ Public Class ThreadLogger
     End Function
 
     Private _totalThreadCount As Integer = 0
-    Private _sucessCount As Integer = 0
+    Private _successCount As Integer = 0
     Private _failCount As Integer = 0
     Private _rejectCount As Integer = 0
     Private _duplicateCount As Integer = 0
@@ -345,7 +345,7 @@ Public Class ThreadLogger
         If logStatus = logstatus.success Then
             Debugger.Log(1, "success", String.Format("Item {0} successfully added {1}", linkID, vbCrLf))
             Me.message.Add(String.Format("Item {0} successfully added", linkID))
-            _sucessCount += 1
+            _successCount += 1
         ElseIf logStatus = logstatus.duplicate Then
             Debugger.Log(2, "duplicate", String.Format("Item {0} has been alraedy been added or used. (duplicate) {1}", linkID, vbCrLf))
             Me.message.Add(String.Format("Item {0} has been alraedy been added or used. (duplicate)", linkID))

@@ -51,12 +51,12 @@ Public Class GoogleApartmentsScratchUnit
     End Function
 
     Public Overrides Function AbstractHTMLObject(ByVal arg As String, ByVal site As String,
-                                                 ByRef BlackLastReturnString As String, ByRef errorcnt As Integer) As Object
+                                                 ByRef BlackListReturnString As String, ByRef errorcnt As Integer) As Object
         Return arg
     End Function
 
     Public Overrides Sub CreateAndStartLogger(ByVal cnt As Integer)
-        logger = BackDoorScratchUnit.NewLogger(_tempStr, cnt)
+        logger = BackDoorScratchUnit.NewLogger(_pageURL, cnt)
     End Sub
 
     Public Overrides Sub handleNoElements(ByVal URL As String, ByRef obj As List(Of Object), ByVal errorcnt As Integer)

@@ -11,7 +11,7 @@ Public MustInherit Class ScratcherUnit
 
 #Region "vars"
 
-    Protected _tempStr As String
+    Protected _pageURL As String
     Private WithEvents _seed As seed
     Private _doc As HtmlDocument
     Protected HTMLproxyObject As WebProxy
@@ -85,14 +85,14 @@ Public MustInherit Class ScratcherUnit
     End Property
 
     Public MustOverride Function AbstractHTMLObject(ByVal arg As String, ByVal site As String,
-                                                    ByRef BlackLastReturnString As String, ByRef errorcnt As Integer) _
+                                                    ByRef BlackListReturnString As String, ByRef errorcnt As Integer) _
         As Object
 
     Public MustOverride Sub CreateAndStartLogger(ByVal cnt As Integer)
 
     Public MustOverride Sub handleNoElements(ByVal URL As String, ByRef obj As List(Of Object), ByVal errorcnt As Integer)
 
-    Public Overridable Function AbstractHTMLObjectByBlackLast(ByVal arg As String, ByVal site As String,
+    Public Overridable Function AbstractHTMLObjectByBlackList(ByVal arg As String, ByVal site As String,
                                                               ByVal bl As BlackLister, ByRef errorcnt As Integer,
                                                               Optional checkonly As Boolean = False) As Object
         If bl IsNot Nothing AndAlso bl.Itemexists(String.Format("{1}_{0}", arg, site)) Then
@@ -103,10 +103,10 @@ Public MustInherit Class ScratcherUnit
             bl.Log(String.Format("{0}_{1}", site, arg))
             Return arg
         End If
-        Dim BlackLastReturnString = String.Empty
-        Dim s = AbstractHTMLObject(arg, site, BlackLastReturnString, errorcnt)
-        If BlackLastReturnString <> String.Empty Then
-            bl.Log(BlackLastReturnString)
+        Dim BlackListReturnString = String.Empty
+        Dim s = AbstractHTMLObject(arg, site, BlackListReturnString, errorcnt)
+        If BlackListReturnString <> String.Empty Then
+            bl.Log(BlackListReturnString)
         End If
         Return s
     End Function
@@ -205,24 +205,24 @@ Public MustInherit Class ScratcherUnit
         If Not _seed Is Nothing Then
             RemoveHandler _seed.cancelling, AddressOf SeedCancelled
             AddHandler _seed.cancelling, AddressOf SeedCancelled
-            _tempStr = String.Format(ConfigurationManager.AppSettings(url), _seed.Args(0))
+            _pageURL = String.Format(ConfigurationManager.AppSettings(url), _seed.Args(0))
             If _seed.lastseed Then
                 ThisIsLastSeed = True
             End If
         Else
-            _tempStr = String.Format(ConfigurationManager.AppSettings(url))
+            _pageURL = String.Format(ConfigurationManager.AppSettings(url))
         End If
-        If _tempStr.StartsWith("SPIDER||") Then
+        If _pageURL.StartsWith("SPIDER||") Then
             _isSpider = True
-            _tempStr = _tempStr.Replace("SPIDER||", "")
+            _pageURL = _pageURL.Replace("SPIDER||", "")
         Else
-            _tempStr = _tempStr.Replace("SUBSPIDER||", "")
+            _pageURL = _pageURL.Replace("SUBSPIDER||", "")
         End If
-        If _tempStr.Contains(";") Then
-            _smartName = _tempStr.Split(";")(1)
-            _tempStr = _tempStr.Split(";")(0)
+        If _pageURL.Contains(";") Then
+            _smartName = _pageURL.Split(";")(1)
+            _pageURL = _pageURL.Split(";")(0)
         End If
-        If baseURL = "" Then baseURL = _tempStr
+        If baseURL = "" Then baseURL = _pageURL
         If baseURL.Contains(";") Then
             _smartName = baseURL.Split(";")(1)
             baseURL = baseURL.Split(";")(0)
@@ -237,7 +237,7 @@ Public MustInherit Class ScratcherUnit
                 threadCnt += 1
 
                 Dim args(1) As Object
-                args(0) = AbstractHTMLObjectByBlackLast(e3, site, bl, errorcnt)
+                args(0) = AbstractHTMLObjectByBlackList(e3, site, bl, errorcnt)
                 args(1) = e3
                 WorkEnd(args, obj, errorcnt)
 
@@ -358,7 +358,7 @@ Public MustInherit Class ScratcherUnit
 
                             ElseIf TypeOf obj1 Is Object() Then
                                 If Not dupelist.Contains(CStr(obj1(3))) AndAlso obj1(3).ToString.Contains("banner") = False Then
-                                    Dim obj2 = AbstractHTMLObjectByBlackLast(obj1(3).ToString, brow, bl, l, True)
+                                    Dim obj2 = AbstractHTMLObjectByBlackList(obj1(3).ToString, brow, bl, l, True)
                                     If obj2 IsNot Nothing Then
 
                                         WorkEnd({obj1, brow}, e.Result(0), l)
@@ -458,7 +458,7 @@ Public MustInherit Class ScratcherUnit
                     Dim lcnt As Integer = logger.Summarize()
                     _seed.percent = 100
                     _seed.Report(logger.Summary, lcnt)
-                    logger.publishExceptuionLog()
+                    logger.publishExceptionLog()
                     logger.publishLogReport()
                 End If
             Else
@@ -515,7 +515,7 @@ Public MustInherit Class ScratcherUnit
         Try
             _seed.Status = seed.seedStatus.Started
             _seed.Report("", -1)
-            DocumentRequestByProxy(_tempStr)
+            DocumentRequestByProxy(_pageURL)
         Catch ex As Exception
             _seed.Status = seed.seedStatus.failed
             _seed.percent = 100
