@@ -147,26 +147,25 @@ Public MustInherit Class ScratcherUnit
         Try
             Dim baseRequest As HttpWebRequest = HttpWebRequest.Create(URL)
             baseRequest.Proxy = Me.HTMLproxyObject
-            Dim x = New WebBrowser()
-            _wb = x
+            _wb = New WebBrowser()
 
-            x.ScriptErrorsSuppressed = True
-            RemoveHandler x.DocumentCompleted, AddressOf InitiateWorkerAfterDoc
-            AddHandler x.DocumentCompleted, AddressOf InitiateWorkerAfterDoc
-            RemoveHandler x.NewWindow, AddressOf WebBrowser1_NewWindow
-            AddHandler x.NewWindow, AddressOf WebBrowser1_NewWindow
-            x.Tag = URL
+            _wb.ScriptErrorsSuppressed = True
+            RemoveHandler _wb.DocumentCompleted, AddressOf InitiateWorkerAfterDoc
+            AddHandler _wb.DocumentCompleted, AddressOf InitiateWorkerAfterDoc
+            RemoveHandler _wb.NewWindow, AddressOf WebBrowser1_NewWindow
+            AddHandler _wb.NewWindow, AddressOf WebBrowser1_NewWindow
+            _wb.Tag = URL
 
-            x.Visible = False
-            x.AllowNavigation = False 'proxy does not pass through redirect. handle redirect seperately in the scratcher class
-            If x.Tag.ToString.EndsWith("/") Then x.Tag = x.Tag.ToString.Substring(0, x.Tag.ToString.LastIndexOf("/"))
+            _wb.Visible = False
+            _wb.AllowNavigation = False 'proxy does not pass through redirect. handle redirect seperately in the scratcher class
+            If _wb.Tag.ToString.EndsWith("/") Then _wb.Tag = _wb.Tag.ToString.Substring(0, _wb.Tag.ToString.LastIndexOf("/"))
             If _
-                x.Tag.ToString.EndsWith(".asp") OrElse x.Tag.ToString.EndsWith(".aspx") _
-                OrElse x.Tag.ToString.EndsWith(".php") _
-                OrElse x.Tag.ToString.EndsWith(".cgi") OrElse x.Tag.ToString.EndsWith(".html") OrElse _
-                x.Tag.ToString.EndsWith(".htm") Then _
-                x.Tag = x.Tag.ToString.Substring(0, x.Tag.ToString.LastIndexOf("/"))
-            x.Navigate(baseRequest.RequestUri)
+                _wb.Tag.ToString.EndsWith(".asp") OrElse _wb.Tag.ToString.EndsWith(".aspx") _
+                OrElse _wb.Tag.ToString.EndsWith(".php") _
+                OrElse _wb.Tag.ToString.EndsWith(".cgi") OrElse _wb.Tag.ToString.EndsWith(".html") OrElse _
+                _wb.Tag.ToString.EndsWith(".htm") Then _
+                _wb.Tag = _wb.Tag.ToString.Substring(0, _wb.Tag.ToString.LastIndexOf("/"))
+            _wb.Navigate(baseRequest.RequestUri)
         Catch webEX As WebException
             logger.Log(ThreadLogger.logstatus.systemException, URL, "URL Failed to load in Web Browser")
             _seed.Status = seed.seedStatus.failed
@@ -229,22 +228,21 @@ Public MustInherit Class ScratcherUnit
         End If
     End Sub
 
-    Public Function WorkSub(ByVal e As String, ByRef obj As List(Of Object), ByRef errorcnt As Integer, ByVal site As String,
+    Public Function WorkSub(ByVal item As String, ByRef obj As List(Of Object), ByRef errorcnt As Integer, ByVal site As String,
                             ByRef bl As BlackLister) As Boolean
-        Dim e3 = e
-        If e3 IsNot Nothing AndAlso e3 <> String.Empty Then
+        If item IsNot Nothing AndAlso item <> String.Empty Then
             Try
                 threadCnt += 1
 
                 Dim args(1) As Object
-                args(0) = AbstractHTMLObjectByBlackList(e3, site, bl, errorcnt)
-                args(1) = e3
+                args(0) = AbstractHTMLObjectByBlackList(item, site, bl, errorcnt)
+                args(1) = item
                 WorkEnd(args, obj, errorcnt)
 
             Catch ex As Exception
                 Dim args(1) As Object
                 args(0) = ex
-                args(1) = e3
+                args(1) = item
                 WorkEnd(args, obj, errorcnt)
 
             End Try
@@ -290,19 +288,16 @@ Public MustInherit Class ScratcherUnit
             Dim l As Integer = 0
             Dim addedcount As Integer = 0
             Dim URL As String = String.Empty
-            Dim brow As String = String.Empty
-            Dim tempobj As String = ""
+            Dim site As String = String.Empty
             Dim cnt As Integer = 0
             Dim isCOm As Boolean = False
-            Dim _doc As HtmlDocument = e.Argument(0)
+            Dim doc As HtmlDocument = e.Argument(0)
             Dim bl As BlackLister = e.Argument(5)
-            Dim _lastSeed As seed = e.Argument(3)
             e.Result = New Object() {New List(Of Object), e.Argument(2), e.Argument(3)}
             Dim urls As New List(Of HtmlElementCollection)
             Dim els As HtmlElementCollection()
-            Dim hv As Integer
             URL = e.Argument(1)
-            brow = e.Argument(4)
+            site = e.Argument(4)
 
             If URL.ToLower.EndsWith(".com") OrElse URL.ToLower.EndsWith(".net") Then
                 isCOm = True
@@ -316,7 +311,6 @@ Public MustInherit Class ScratcherUnit
                 cnt += elcol.Count
 
             Next
-            hv = 0
             ReportProgress(cnt * -1)
             If CancellationPending Then
                 e.Cancel = True
@@ -334,18 +328,17 @@ Public MustInherit Class ScratcherUnit
                             ReportProgress(100)
                             Exit Sub
                         End If
-                        hv += 1
                         If addedcount <> oldper Then
                             ReportProgress(CInt(addedcount / cnt * 100))
                             oldper = addedcount
                         End If
                         Try
-                            Dim obj1 = GetItemFromTag(elm, brow, isCOm, _doc)
+                            Dim obj1 = GetItemFromTag(elm, site, isCOm, doc)
                             If TypeOf obj1 Is String Then
                                 If Not dupelist.Contains(CStr(obj1)) AndAlso Not obj1.ToString.Contains("banner") _
                                     AndAlso Not obj1.ToString = String.Empty Then
 
-                                    If WorkSub(CStr(obj1), e.Result(0), l, brow, bl) = False Then
+                                    If WorkSub(CStr(obj1), e.Result(0), l, site, bl) = False Then
                                         l += 1
                                         logger.Log(ThreadLogger.logstatus.notTarget, elm.OuterHtml, "")
                                     Else
@@ -358,10 +351,10 @@ Public MustInherit Class ScratcherUnit
 
                             ElseIf TypeOf obj1 Is Object() Then
                                 If Not dupelist.Contains(CStr(obj1(3))) AndAlso obj1(3).ToString.Contains("banner") = False Then
-                                    Dim obj2 = AbstractHTMLObjectByBlackList(obj1(3).ToString, brow, bl, l, True)
+                                    Dim obj2 = AbstractHTMLObjectByBlackList(obj1(3).ToString, site, bl, l, True)
                                     If obj2 IsNot Nothing Then
 
-                                        WorkEnd({obj1, brow}, e.Result(0), l)
+                                        WorkEnd({obj1, site}, e.Result(0), l)
                                     Else
                                         l += 1
                                         logger.Log(ThreadLogger.logstatus.notTarget, elm.OuterHtml, "No Need")
@@ -376,7 +369,7 @@ Public MustInherit Class ScratcherUnit
                                 Dim setl = False, addedcnt As Integer = 0
                                 For Each li As String In CType(obj1, List(Of Object))
                                     If Not dupelist.Contains(li) Then
-                                        If WorkSub(li, e.Result(0), l, brow, bl) Then
+                                        If WorkSub(li, e.Result(0), l, site, bl) Then
                                             addedcnt += 1
                                             dupelist.Add(li)
                                         End If
@@ -396,13 +389,13 @@ Public MustInherit Class ScratcherUnit
                         Catch ex As Exception
                             l += 1
                             addedcount = e.Result(0).Count + l
-                            logger.Log(ThreadLogger.logstatus.systemException, brow, ex.ToString)
+                            logger.Log(ThreadLogger.logstatus.systemException, site, ex.ToString)
                         End Try
                     Next
                 Next
 
                 If l >= cnt Then
-                    handleNoElements(brow, e.Result(0), l)
+                    handleNoElements(site, e.Result(0), l)
                 Else
                     Dim cnt2 As Integer = 0
                     Do While addedcount < cnt AndAlso cnt2 < 600
