@@ -301,7 +301,7 @@ Public Class ThreadLogger
 
         If _duplicateCount > 0 Then
             ' Any duplicate sets the overall code to 2, whatever came before.
-            overallsummary = If(overallsummary = 3, 2, 2)
+            overallsummary = 2
             summaryList.Append(_duplicateCount.ToString).Append(" thread(s) were duplicate from last process.")
         End If
 

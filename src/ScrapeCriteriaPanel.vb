@@ -3,7 +3,6 @@ Imports System.Timers
 Imports System.IO
 Imports System.Configuration
 Imports System.Threading
-Imports System.Windows.Forms.ControlBindingsCollection
 
 Public Class ScrapeCriteriaPanel
     Implements ICriteriaPanel
@@ -11,7 +10,7 @@ Public Class ScrapeCriteriaPanel
     ''' Keys are source addresses with "SUBSPIDER||" and "SPIDER" removed and then lowercased.
     ''' InitiateSeeds adds one per seed, and ClearSeeds does not empty this list.
     ''' </summary>
-    Private _URLmem As new List(Of String)()
+    Private _URLmem As New List(Of String)()
     Private _controller As CriteriaController
     Private _resultPanel As Panel
     Private _package As Integer = 2000
@@ -36,7 +35,7 @@ Public Class ScrapeCriteriaPanel
     Private Sub BackDoorCriteria_Load(sender As Object, e As EventArgs) Handles Me.Load
         _picpath = ConfigurationManager.AppSettings("BackDoorImages")
         If Not Directory.Exists(_picpath) Then
-            Directory.createDirectory(_picpath)
+            Directory.CreateDirectory(_picpath)
         End If
 
         Dim dir As DirectoryInfo
@@ -86,7 +85,7 @@ Public Class ScrapeCriteriaPanel
                     firstTime = False
                 End If
             Next
-            Label5.Text = string.Format("URL: {0}    Selected: {1}", ListBox1.Items.Count, ListBox1.SelectedItems.Count) 
+            Label5.Text = String.Format("URL: {0}    Selected: {1}", ListBox1.Items.Count, ListBox1.SelectedItems.Count) 
         Else
             Controller.ClearSeedControls()
         End If
@@ -152,7 +151,7 @@ Public Class ScrapeCriteriaPanel
             Dim sURL As String = args(0)
             Dim ihgt As Integer = args(1)
             Dim iwid As Integer = args(2)
-            Dim newSeed As seed = New seed(String.Format("backdoor Scan of  URL: {0}", sURL.Replace("SUBSPIDER||", "").Replace("SPIDER", "")), New String() {sURL, ihgt, iwid}, seedPanel, IIf(init = False, True, False))
+            Dim newSeed As seed = New seed(String.Format("backdoor Scan of  URL: {0}", sURL.Replace("SUBSPIDER||", "").Replace("SPIDER", "")), New String() {sURL, ihgt, iwid}, seedPanel, Not init)
             With newSeed
                 AddHandler .YouGotStuff, AddressOf AddResults
                 _seedcount += 1
