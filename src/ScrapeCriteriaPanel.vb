@@ -149,9 +149,9 @@ Public Class ScrapeCriteriaPanel
         If Not _URLmem.Contains(args(0).ToString.Replace("SUBSPIDER||", "").Replace("SPIDER", "").ToLower) Then
 
             Dim sURL As String = args(0)
-            Dim ihgt As Integer = args(1)
-            Dim iwid As Integer = args(2)
-            Dim newSeed As seed = New seed(String.Format("backdoor Scan of  URL: {0}", sURL.Replace("SUBSPIDER||", "").Replace("SPIDER", "")), New String() {sURL, ihgt, iwid}, seedPanel, Not init)
+            Dim iwid As Integer = args(1)
+            Dim ihgt As Integer = args(2)
+            Dim newSeed As seed = New seed(String.Format("backdoor Scan of  URL: {0}", sURL.Replace("SUBSPIDER||", "").Replace("SPIDER", "")), New String() {sURL, iwid, ihgt}, seedPanel, Not init)
             With newSeed
                 AddHandler .YouGotStuff, AddressOf AddResults
                 _seedcount += 1
