@@ -1,4 +1,4 @@
-' Part of the stand-in for the browser engine (see WebBrowser.vb): the parsed page, held by
+' Part of the stand-in for the browser engine (see Engine.vb): the parsed page, held by
 ' HtmlAgilityPack. One class serves as the document and as its elements, and gives what Mono's
 ' HtmlDocument, HtmlElementCollection and HtmlElement ask of them for the program's calls. The
 ' rest throws NotSupportedException.
